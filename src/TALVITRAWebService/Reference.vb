@@ -9,6 +9,168 @@ Imports System.Web.Services.Protocols
 Imports System.Xml.Serialization
 
 Namespace TALVITRAWebService
+
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.42"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code"),  _
+     System.Web.Services.WebServiceBindingAttribute(Name:="ServiceSoap", [Namespace]:="http://JalviNix/TALVITRAWebService/")>  _
+    Partial Public Class Service
+        Inherits System.Web.Services.Protocols.SoapHttpClientProtocol
+
+        '''<remarks/>
+        Public Sub New()
+            MyBase.New
+            ' The central service's address is the setting FenmeRel_TALVITRAWebService_Service in
+            ' FenmeRel.exe.config.
+            Me.Url = System.Configuration.ConfigurationManager.AppSettings("FenmeRel_TALVITRAWebService_Service")
+        End Sub
+
+        '''<remarks/>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://JalviNix/TALVITRAWebService/GetCommand", RequestNamespace:="http://JalviNix/TALVITRAWebService/", ResponseNamespace:="http://JalviNix/TALVITRAWebService/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function GetCommand(ByVal SiteID As Integer, ByVal Command As String) As String
+            Dim results() As Object = Me.Invoke("GetCommand", New Object() {SiteID, Command})
+            Return CType(results(0),String)
+        End Function
+
+        '''<remarks/>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://JalviNix/TALVITRAWebService/UpdateCommand", RequestNamespace:="http://JalviNix/TALVITRAWebService/", ResponseNamespace:="http://JalviNix/TALVITRAWebService/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function UpdateCommand(ByVal SiteID As Integer, ByVal ServerCmd As String) As Integer
+            Dim results() As Object = Me.Invoke("UpdateCommand", New Object() {SiteID, ServerCmd})
+            Return CType(results(0),Integer)
+        End Function
+
+        '''<remarks/>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://JalviNix/TALVITRAWebService/SetSiteSettings", RequestNamespace:="http://JalviNix/TALVITRAWebService/", ResponseNamespace:="http://JalviNix/TALVITRAWebService/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function SetSiteSettings(ByVal SiteID As Integer, ByVal Data As String) As Integer
+            Dim results() As Object = Me.Invoke("SetSiteSettings", New Object() {SiteID, Data})
+            Return CType(results(0),Integer)
+        End Function
+
+        '''<remarks/>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://JalviNix/TALVITRAWebService/SetNodeSettings5", RequestNamespace:="http://JalviNix/TALVITRAWebService/", ResponseNamespace:="http://JalviNix/TALVITRAWebService/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function SetNodeSettings5(ByVal SiteID As Integer, ByVal ServerCmd As String, ByVal Data As String) As Integer
+            Dim results() As Object = Me.Invoke("SetNodeSettings5", New Object() {SiteID, ServerCmd, Data})
+            Return CType(results(0),Integer)
+        End Function
+
+        '''<remarks/>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://JalviNix/TALVITRAWebService/SetNodeSettings6", RequestNamespace:="http://JalviNix/TALVITRAWebService/", ResponseNamespace:="http://JalviNix/TALVITRAWebService/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function SetNodeSettings6(ByVal SiteID As Integer, ByVal ServerCmd As String, ByVal Data As String) As Integer
+            Dim results() As Object = Me.Invoke("SetNodeSettings6", New Object() {SiteID, ServerCmd, Data})
+            Return CType(results(0),Integer)
+        End Function
+
+        '''<remarks/>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://JalviNix/TALVITRAWebService/SetServiceStatus", RequestNamespace:="http://JalviNix/TALVITRAWebService/", ResponseNamespace:="http://JalviNix/TALVITRAWebService/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function SetServiceStatus(ByVal SiteID As Integer, ByVal Data As String) As Integer
+            Dim results() As Object = Me.Invoke("SetServiceStatus", New Object() {SiteID, Data})
+            Return CType(results(0),Integer)
+        End Function
+
+        '''<remarks/>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://JalviNix/TALVITRAWebService/SetNodeStatus2", RequestNamespace:="http://JalviNix/TALVITRAWebService/", ResponseNamespace:="http://JalviNix/TALVITRAWebService/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function SetNodeStatus2(ByVal SiteID As Integer, ByVal ServerCmd As String, <System.Xml.Serialization.XmlElementAttribute(DataType:="base64Binary")> ByVal Data() As Byte) As Integer
+            Dim results() As Object = Me.Invoke("SetNodeStatus2", New Object() {SiteID, ServerCmd, Data})
+            Return CType(results(0),Integer)
+        End Function
+
+        '''<remarks/>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://JalviNix/TALVITRAWebService/SetNodeStatus3", RequestNamespace:="http://JalviNix/TALVITRAWebService/", ResponseNamespace:="http://JalviNix/TALVITRAWebService/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function SetNodeStatus3(ByVal SiteID As Integer, ByVal ServerCmd As String, ByVal Data As String) As Integer
+            Dim results() As Object = Me.Invoke("SetNodeStatus3", New Object() {SiteID, ServerCmd, Data})
+            Return CType(results(0),Integer)
+        End Function
+
+        '''<remarks/>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://JalviNix/TALVITRAWebService/SetNodeData1", RequestNamespace:="http://JalviNix/TALVITRAWebService/", ResponseNamespace:="http://JalviNix/TALVITRAWebService/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function SetNodeData1(ByVal SiteID As Integer, ByVal ServerCmd As String, <System.Xml.Serialization.XmlElementAttribute(DataType:="base64Binary")> ByVal Data() As Byte) As Integer
+            Dim results() As Object = Me.Invoke("SetNodeData1", New Object() {SiteID, ServerCmd, Data})
+            Return CType(results(0),Integer)
+        End Function
+
+        '''<remarks/>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://JalviNix/TALVITRAWebService/SetNodeData3", RequestNamespace:="http://JalviNix/TALVITRAWebService/", ResponseNamespace:="http://JalviNix/TALVITRAWebService/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function SetNodeData3(ByVal SiteID As Integer, ByVal ServerCmd As String, ByVal Data As String) As Integer
+            Dim results() As Object = Me.Invoke("SetNodeData3", New Object() {SiteID, ServerCmd, Data})
+            Return CType(results(0),Integer)
+        End Function
+
+        '''<remarks/>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://JalviNix/TALVITRAWebService/SetWTRNodeData", RequestNamespace:="http://JalviNix/TALVITRAWebService/", ResponseNamespace:="http://JalviNix/TALVITRAWebService/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function SetWTRNodeData(ByVal SiteID As Integer, ByVal ServerCmd As String, ByVal Data As String) As Integer
+            Dim results() As Object = Me.Invoke("SetWTRNodeData", New Object() {SiteID, ServerCmd, Data})
+            Return CType(results(0),Integer)
+        End Function
+
+        '''<remarks/>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://JalviNix/TALVITRAWebService/SetSMSRecipients1", RequestNamespace:="http://JalviNix/TALVITRAWebService/", ResponseNamespace:="http://JalviNix/TALVITRAWebService/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function SetSMSRecipients1(ByVal SiteID As Integer, ByVal Data As String) As Integer
+            Dim results() As Object = Me.Invoke("SetSMSRecipients1", New Object() {SiteID, Data})
+            Return CType(results(0),Integer)
+        End Function
+
+        '''<remarks/>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://JalviNix/TALVITRAWebService/SetDiagnosticData1", RequestNamespace:="http://JalviNix/TALVITRAWebService/", ResponseNamespace:="http://JalviNix/TALVITRAWebService/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function SetDiagnosticData1(ByVal SiteID As Integer, ByVal ServerCmd As String, <System.Xml.Serialization.XmlElementAttribute(DataType:="base64Binary")> ByVal Data() As Byte) As Integer
+            Dim results() As Object = Me.Invoke("SetDiagnosticData1", New Object() {SiteID, ServerCmd, Data})
+            Return CType(results(0),Integer)
+        End Function
+
+        '''<remarks/>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://JalviNix/TALVITRAWebService/SetDiagnosticData3", RequestNamespace:="http://JalviNix/TALVITRAWebService/", ResponseNamespace:="http://JalviNix/TALVITRAWebService/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function SetDiagnosticData3(ByVal SiteID As Integer, ByVal ServerCmd As String, ByVal Data As String) As Integer
+            Dim results() As Object = Me.Invoke("SetDiagnosticData3", New Object() {SiteID, ServerCmd, Data})
+            Return CType(results(0),Integer)
+        End Function
+
+        '''<remarks/>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://JalviNix/TALVITRAWebService/Browse", RequestNamespace:="http://JalviNix/TALVITRAWebService/", ResponseNamespace:="http://JalviNix/TALVITRAWebService/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Function Browse(ByVal FilePath As String, ByVal FileExtension As FileExtensions) As FileInformation()
+            Dim results() As Object = Me.Invoke("Browse", New Object() {FilePath, FileExtension})
+            Return CType(results(0),FileInformation())
+        End Function
+
+        '''<remarks/>
+        <System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://JalviNix/TALVITRAWebService/DownloadFile", RequestNamespace:="http://JalviNix/TALVITRAWebService/", ResponseNamespace:="http://JalviNix/TALVITRAWebService/", Use:=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle:=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)>  _
+        Public Sub DownloadFile(ByVal Files() As FileInformation, ByVal SiteID As Integer)
+            Me.Invoke("DownloadFile", New Object() {Files, SiteID})
+        End Sub
+    End Class
+
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.832"),  _
+     System.SerializableAttribute(),  _
+     System.Xml.Serialization.XmlTypeAttribute([Namespace]:="http://JalviNix/TALVITRAWebService/")>  _
+    Public Enum FileExtensions
+
+        '''<remarks/>
+        htm
+
+        '''<remarks/>
+        html
+
+        '''<remarks/>
+        asp
+
+        '''<remarks/>
+        aspx
+
+        '''<remarks/>
+        jpg
+
+        '''<remarks/>
+        gif
+
+        '''<remarks/>
+        dll
+
+        '''<remarks/>
+        exe
+
+        '''<remarks/>
+        all
+    End Enum
     
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Xml", "2.0.50727.832"),  _
