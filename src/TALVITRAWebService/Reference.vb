@@ -18,12 +18,15 @@ Namespace TALVITRAWebService
     Partial Public Class Service
         Inherits System.Web.Services.Protocols.SoapHttpClientProtocol
 
+        ' The central service's address is the setting FenmeRel_TALVITRAWebService_Service in
+        ' FenmeRel.exe.config. It is read before the first proxy is made: under Mono, making one
+        ' puts System.Web's configuration in place of the program's.
+        Private Shared ReadOnly DefaultUrl As String = System.Configuration.ConfigurationManager.AppSettings("FenmeRel_TALVITRAWebService_Service")
+
         '''<remarks/>
         Public Sub New()
             MyBase.New
-            ' The central service's address is the setting FenmeRel_TALVITRAWebService_Service in
-            ' FenmeRel.exe.config.
-            Me.Url = System.Configuration.ConfigurationManager.AppSettings("FenmeRel_TALVITRAWebService_Service")
+            Me.Url = DefaultUrl
         End Sub
 
         '''<remarks/>
