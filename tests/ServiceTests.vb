@@ -1,0 +1,63 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Threading
+Imports Microsoft.Win32
+Imports Xunit
+
+' OnStart and OnStop as the service manager calls them, with registry values of the test's own.
+Public Class ServiceTests
+
+    Private ReadOnly m_Log As String = Path.Combine(Work, "ServiceLog-" & Guid.NewGuid().ToString("N") & ".txt")
+
+    Private Function Start() As FenmeRel.ClientService
+        Using key As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Cypress")
+            key.SetValue("FenmeRelLogFileName", m_Log)
+            key.SetValue("FenmeRelPollingInterval", "100")
+            key.SetValue("SMSServiceLogFileSize", "1000000")
+            key.SetValue("SiteID", "34")
+            key.SetValue("InternetEnabled", "True")
+            key.SetValue("DCServiceRestart", "0")
+        End Using
+        Dim service As New FenmeRel.ClientService
+        Invoke(service, "OnStart", New Object() {New String() {}})
+        Return service
+    End Function
+
+    Private Shared Sub Invoke(ByVal Service As FenmeRel.ClientService, ByVal Method As String, ByVal Args() As Object)
+        GetType(FenmeRel.ClientService).GetMethod(Method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Service, Args)
+    End Sub
+
+    <Fact>
+    Public Sub OnStartLogsTheValuesReadAndOnStopEndsThePollingThread()
+        Dim service As FenmeRel.ClientService = Start()
+        Dim polling As Thread = CType(GetType(FenmeRel.ClientService).GetField("m_oPollingThread", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(service), Thread)
+        Invoke(service, "OnStop", Nothing)
+
+        Assert.True(polling.Join(10000))
+        Dim log As String = File.ReadAllText(m_Log)
+        For Each line As String In {"FenmeRel Version 1.0.0.0", "filePath=" & m_Log, "POLL_TIME=100", "FenmeRelLogFileSize = 1000000", "SiteID = 34", "OnStart()", "OnStop()"}
+            Assert.Contains(line, log)
+        Next
+        Assert.Equal("34", FenmeRel.GlobalModule.SiteID)
+    End Sub
+
+    <Fact>
+    Public Sub CleanDiskAtStartDeletesOldLogFilesOnly()
+        Dim web As String = Path.Combine(Work, "C:\Inetpub\wwwroot\log")
+        Dim site As String = Path.Combine(Work, "C:\TALVITRALog")
+        Dim files As New Dictionary(Of String, Integer) From {
+            {Path.Combine(web, "old.txt"), 8}, {Path.Combine(web, "recent.txt"), 6}, {Path.Combine(web, "old.log"), 8},
+            {Path.Combine(site, "WGRDC1.txt"), 31}, {Path.Combine(site, "WGRDC2.txt"), 29},
+            {Path.Combine(site, "TALVITRAWeb1.txt"), 31}, {Path.Combine(site, "TALVITRAWeb2.txt"), 29}, {Path.Combine(site, "Other.txt"), 31}}
+        For Each f As KeyValuePair(Of String, Integer) In files
+            File.WriteAllText(f.Key, "log")
+            File.SetLastWriteTime(f.Key, Now.AddDays(-f.Value))
+        Next
+
+        Invoke(Start(), "OnStop", Nothing)
+
+        Dim kept As String() = files.Keys.Where(Function(f) File.Exists(f)).Select(Function(f) Path.GetFileName(f)).ToArray()
+        Assert.Equal({"recent.txt", "old.log", "WGRDC2.txt", "TALVITRAWeb2.txt", "Other.txt"}, kept)
+    End Sub
+
+End Class
