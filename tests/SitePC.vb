@@ -31,7 +31,6 @@ Friend Module SitePC
         db.Start(0)
         Central = New CentralStandIn(New FenmeRel.TALVITRAWebService.Service().Url, Path.Combine(Work, "central"))
         Central.Start()
-
     End Sub
 
     Private Function FindRoot() As String
