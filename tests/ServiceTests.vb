@@ -19,19 +19,15 @@ Public Class ServiceTests
             key.SetValue("DCServiceRestart", "0")
         End Using
         Dim service As New FenmeRel.ClientService
-        Invoke(service, "OnStart", New Object() {New String() {}})
+        CallPrivate(service, "OnStart", New Object() {New String() {}})
         Return service
     End Function
-
-    Private Shared Sub Invoke(ByVal Service As FenmeRel.ClientService, ByVal Method As String, ByVal Args() As Object)
-        GetType(FenmeRel.ClientService).GetMethod(Method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Service, Args)
-    End Sub
 
     <Fact>
     Public Sub OnStartLogsTheValuesReadAndOnStopEndsThePollingThread()
         Dim service As FenmeRel.ClientService = Start()
         Dim polling As Thread = CType(GetType(FenmeRel.ClientService).GetField("m_oPollingThread", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(service), Thread)
-        Invoke(service, "OnStop", Nothing)
+        CallPrivate(service, "OnStop", Nothing)
 
         Assert.True(polling.Join(10000))
         Dim log As String = File.ReadAllText(m_Log)
@@ -54,7 +50,7 @@ Public Class ServiceTests
             File.SetLastWriteTime(f.Key, Now.AddDays(-f.Value))
         Next
 
-        Invoke(Start(), "OnStop", Nothing)
+        CallPrivate(Start(), "OnStop", Nothing)
 
         Dim kept As String() = files.Keys.Where(Function(f) File.Exists(f)).Select(Function(f) Path.GetFileName(f)).ToArray()
         Assert.Equal({"recent.txt", "old.log", "WGRDC2.txt", "TALVITRAWeb2.txt", "Other.txt"}, kept)

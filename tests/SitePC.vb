@@ -60,8 +60,12 @@ Friend Module SitePC
         File.WriteAllText(Central.ReceivedFile, "")
         FenmeRel.GlobalModule._logData.Init("FenmeRel", LogFile, 0)
         FenmeRel.GlobalModule.SiteID = "12"
-        Dim service As New FenmeRel.ClientService
-        GetType(FenmeRel.ClientService).GetMethod("OnTimedEvent", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(service, Nothing)
+        CallPrivate(New FenmeRel.ClientService, "OnTimedEvent", Nothing)
+    End Sub
+
+    ' Calls a ClientService method that only the service manager or the service itself calls.
+    Friend Sub CallPrivate(ByVal Service As FenmeRel.ClientService, ByVal Method As String, ByVal Args() As Object)
+        GetType(FenmeRel.ClientService).GetMethod(Method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Service, Args)
     End Sub
 
     Friend Function OpenCommands() As String()
