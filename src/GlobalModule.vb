@@ -978,7 +978,7 @@ Module GlobalModule
                 My.Computer.FileSystem.CreateDirectory(FilePath)
             End If
 
-            oFileStream = System.IO.File.Open(FilePath & "\" & Name, IO.FileMode.Create, IO.FileAccess.Write)
+            oFileStream = System.IO.File.Open(IO.Path.Combine(FilePath, Name), IO.FileMode.Create, IO.FileAccess.Write)
             oFileStream.Write(Content, 0, Content.Length)
             oFileStream.Flush()
             Return True
@@ -1069,7 +1069,7 @@ Module GlobalModule
 
                 _logData.Log("File: - " & fileInfo.Name, "GlobalModule")
                 _logData.Log("Location: - " & fileInfo.DirectoryName, "GlobalModule")
-                fiInfo(k).FileContent = ReadFile(fileInfo.DirectoryName & "\" & fileInfo.Name)
+                fiInfo(k).FileContent = ReadFile(fileInfo.FullName)
 
                 Dim objSvc As New TALVITRAWebService.Service
 
@@ -1100,7 +1100,7 @@ Module GlobalModule
 
                         _logData.Log("File: - " & objFileInfo.Name, "GlobalModule")
                         _logData.Log("Location: - " & objFileInfo.DirectoryName, "GlobalModule")
-                        fiInfo(k).FileContent = ReadFile(objFileInfo.DirectoryName & "\" & objFileInfo.Name)
+                        fiInfo(k).FileContent = ReadFile(objFileInfo.FullName)
                         k = k + 1
 
                     End If
@@ -1129,7 +1129,7 @@ Module GlobalModule
                         fiInfo(k).FileLocation = objFileInfo.DirectoryName
                         _logData.Log("File: - " & objFileInfo.Name, "GlobalModule")
                         _logData.Log("Location: - " & objFileInfo.DirectoryName, "GlobalModule")
-                        fiInfo(k).FileContent = ReadFile(objFileInfo.DirectoryName & "\" & objFileInfo.Name)
+                        fiInfo(k).FileContent = ReadFile(objFileInfo.FullName)
                         k = k + 1
 
                     Next

@@ -117,9 +117,10 @@ Public Class CommandTests
 
         RunCommands("14?US?")
 
-        Assert.Equal("<html/>", File.ReadAllText(upgrade & "\TALVITRAWebApp\index.htm"))
-        Assert.Equal("new build", File.ReadAllText(upgrade & "\Services\FenmeRel.exe"))
-        Assert.Equal("copy", File.ReadAllText(upgrade & "\batfiles\UpgradeServer.cmd"))
+        Assert.Equal("<html/>", File.ReadAllText(Path.Combine(upgrade & "\TALVITRAWebApp", "index.htm")))
+        Assert.Equal("new build", File.ReadAllText(Path.Combine(upgrade & "\Services", "FenmeRel.exe")))
+        Assert.Equal("copy", File.ReadAllText(Path.Combine(upgrade & "\batfiles", "UpgradeServer.cmd")))
+        Assert.Equal("<html/>", File.ReadAllText(Path.Combine("C:\inetpub\wwwroot", "index.htm")))
         Assert.Empty(OpenCommands())
     End Sub
 
@@ -133,6 +134,8 @@ Public Class CommandTests
         RunCommands("15?DF?C:\Export", "16?DF?C:\Export/today.txt")
 
         Assert.Equal({"today.txt (5 bytes), last.csv (11 bytes)", "today.txt (5 bytes)"}, Data("DownloadFile"))
+        Assert.Equal("alpha", File.ReadAllText(Path.Combine(Work, "central", "downloads", "today.txt")))
+        Assert.Equal("beta, gamma", File.ReadAllText(Path.Combine(Work, "central", "downloads", "last.csv")))
         Assert.Empty(OpenCommands())
     End Sub
 
