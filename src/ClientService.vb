@@ -72,9 +72,9 @@ Public Class ClientService
                 filePath = "C:\Inetpub\wwwroot\log\FenmeRelLog.txt"
             End If
 
-            POLL_TIME = logKey.GetValue("FenmeRelPollingInterval")
+            POLL_TIME = logKey.GetValue("FenmeRelPollingInterval", POLL_TIME)
 
-            Dim logfileSize As Long = logKey.GetValue("SMSServiceLogFileSize")
+            Dim logfileSize As Long = logKey.GetValue("FenmeRelLogFileSize", logKey.GetValue("SMSServiceLogFileSize"))
             SiteID = logKey.GetValue("SiteID")
 
             If logKey.GetValue("InternetEnabled") <> "" Then
@@ -98,6 +98,7 @@ Public Class ClientService
 
         Catch ex As Exception
             _logData.WriteToEventLog(ex.Message, EventLogEntryType.Error)
+            Throw
         End Try
     End Sub
 
@@ -141,33 +142,36 @@ Public Class ClientService
     Private Sub BBWatchDog()
         Dim EventLogKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Cypress", True)
         ' Restart Data Collector service if DCServiceRestart is set
+        Try
 
-        Dim restartDCService As Boolean = False
-        If EventLogKey.GetValue("DCServiceRestart") <> "" Then
-            restartDCService = CBool(EventLogKey.GetValue("DCServiceRestart"))
-        End If
-
-        If restartDCService Then
-
-            _logData.Log("Restart DataCollectorService", MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
-
-            Dim SMSS As System.ServiceProcess.ServiceController = _
-             New System.ServiceProcess.ServiceController()
-
-            SMSS.ServiceName = "DataCollectorService"
-
-            If SMSS.Status <> ServiceControllerStatus.Stopped Then
-                SMSS.Stop()
-                Threading.Thread.Sleep(10000)
-                SMSS.Start()
-            ElseIf SMSS.Status = ServiceControllerStatus.Stopped Then
-                SMSS.Start()
+            Dim restartDCService As Boolean = False
+            If EventLogKey.GetValue("DCServiceRestart") <> "" Then
+                restartDCService = CBool(EventLogKey.GetValue("DCServiceRestart"))
             End If
-            EventLogKey.SetValue("DCServiceRestart", "0", Microsoft.Win32.RegistryValueKind.String)
-            _logData.Log("Set DCServiceRestart=0", MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
-        End If
 
-        EventLogKey.Close()
+            If restartDCService Then
+
+                _logData.Log("Restart DataCollectorService", MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
+
+                Dim SMSS As System.ServiceProcess.ServiceController = _
+                 New System.ServiceProcess.ServiceController()
+
+                SMSS.ServiceName = "DataCollectorService"
+
+                If SMSS.Status <> ServiceControllerStatus.Stopped Then
+                    If SMSS.Status <> ServiceControllerStatus.StopPending Then SMSS.Stop()
+                    SMSS.WaitForStatus(ServiceControllerStatus.Stopped, TimeSpan.FromSeconds(60))
+                    SMSS.Start()
+                ElseIf SMSS.Status = ServiceControllerStatus.Stopped Then
+                    SMSS.Start()
+                End If
+                EventLogKey.SetValue("DCServiceRestart", "0", Microsoft.Win32.RegistryValueKind.String)
+                _logData.Log("Set DCServiceRestart=0", MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
+            End If
+
+        Finally
+            EventLogKey.Close()
+        End Try
 
         If Not m_ramCounter Is Nothing Then
             Dim MemAvailable As Object = CInt(m_ramCounter.NextValue)

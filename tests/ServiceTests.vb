@@ -9,7 +9,8 @@ Public Class ServiceTests
 
     Private ReadOnly m_Log As String = Path.Combine(Work, "ServiceLog-" & Guid.NewGuid().ToString("N") & ".txt")
 
-    Private Function Start() As FenmeRel.ClientService
+    ' Starts the service with the test's registry values, as Change leaves them.
+    Private Function Start(Optional ByVal Change As Action(Of RegistryKey) = Nothing) As FenmeRel.ClientService
         Using key As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Cypress")
             key.SetValue("FenmeRelLogFileName", m_Log)
             key.SetValue("FenmeRelPollingInterval", "100")
@@ -17,6 +18,7 @@ Public Class ServiceTests
             key.SetValue("SiteID", "34")
             key.SetValue("InternetEnabled", "True")
             key.SetValue("DCServiceRestart", "0")
+            If Change IsNot Nothing Then Change(key)
         End Using
         Dim service As New FenmeRel.ClientService
         CallPrivate(service, "OnStart", New Object() {New String() {}})
@@ -35,6 +37,23 @@ Public Class ServiceTests
             Assert.Contains(line, log)
         Next
         Assert.Equal("34", FenmeRel.GlobalModule.SiteID)
+    End Sub
+
+    <Fact>
+    Public Sub OnStartFailsWhenItCannotWriteItsLog()
+        Dim err As TargetInvocationException = Assert.Throws(Of TargetInvocationException)( _
+            Function() Start(Sub(key) key.SetValue("FenmeRelLogFileName", Path.Combine(Work, "missing", "FenmeRelLog.txt"))))
+
+        Assert.IsType(Of DirectoryNotFoundException)(err.InnerException)
+    End Sub
+
+    <Fact>
+    Public Sub OnStartKeepsThePollingIntervalWhenTheRegistryHasNone()
+        FenmeRel.GlobalModule.POLL_TIME = 5000
+
+        CallPrivate(Start(Sub(key) key.DeleteValue("FenmeRelPollingInterval")), "OnStop", Nothing)
+
+        Assert.Equal(5000L, FenmeRel.GlobalModule.POLL_TIME)
     End Sub
 
     <Fact>
