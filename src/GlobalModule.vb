@@ -200,8 +200,8 @@ Module GlobalModule
                     End If
 
                     If SvcCtrl.Status <> ServiceControllerStatus.Stopped Then
-                        SvcCtrl.Stop()
-                        System.Threading.Thread.Sleep(5000)
+                        If SvcCtrl.Status <> ServiceControllerStatus.StopPending Then SvcCtrl.Stop()
+                        SvcCtrl.WaitForStatus(ServiceControllerStatus.Stopped, TimeSpan.FromSeconds(60))
                         SvcCtrl.Start()
                         Exit For
                     End If
@@ -360,6 +360,7 @@ Module GlobalModule
                 sqlCon.Close()
             End If
             _logData.Log(e.Message, "GlobalModule")
+            Return ""
 
         End Try
 
@@ -788,6 +789,7 @@ Module GlobalModule
         p.StartInfo.WorkingDirectory = strpath
 
         p.StartInfo.FileName = "DeleteLogFile.bat"
+        p.StartInfo.Arguments = StartDate & " " & EndDate
         p.StartInfo.CreateNoWindow = False
 
         p.Start()
@@ -815,7 +817,7 @@ Module GlobalModule
 
         End If
 
-
+        Return True
     End Function
 
 
@@ -1057,7 +1059,7 @@ Module GlobalModule
 
                 Dim fileInfo As IO.FileInfo = My.Computer.FileSystem.GetFileInfo(FilePath)
 
-                ReDim Preserve fiInfo(1)
+                ReDim Preserve fiInfo(0)
                 fiInfo(0) = New TALVITRAWebService.FileInformation
                 fiInfo(k).Name = fileInfo.Name
                 fiInfo(k).Size = fileInfo.Length
@@ -1106,6 +1108,7 @@ Module GlobalModule
                     End If
 
                 Next
+                ReDim Preserve fiInfo(k - 1)
 
                 'Read file in sub-folder
                 Dim fdSubDir() As System.IO.DirectoryInfo = fdDir.GetDirectories
@@ -1140,6 +1143,7 @@ Module GlobalModule
         Catch e As Exception
 
             _logData.Log("exception:-" & e.Message, "GlobalModule")
+            Exit Sub
 
         End Try
 
@@ -1160,6 +1164,7 @@ Module GlobalModule
             Return inByte
 
         Catch e As Exception
+            _logData.Log(e.Message, "GlobalModule")
             Return Nothing
         Finally
             If Not (oFileStream Is Nothing) Then

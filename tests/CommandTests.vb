@@ -46,6 +46,12 @@ Public Class CommandTests
         Dim node6 As String = "6?'Door'?30?''?0?1?0?1?0?0?0?0?66?2?'d'?'c'?'T2'?'ip'?'dd'?mac;"
         Assert.Equal({node5, node5 & node6}, Data("SetNodeSettings6"))
         Assert.Empty(OpenCommands())
+
+        ' A row that can't be read sends no settings and leaves the command open.
+        Sql("INSERT INTO [TALVITRAData].[dbo].[NodeSettings] VALUES (7, 'Gate', 30, '', 0, 1, 0, 1, NULL, 0, 0, 0, 67, 2, 'd', 'c', 'T2', 'ip', 'dd', 'mac')")
+        RunCommands("6?CF?")
+        Assert.Empty(Data("SetNodeSettings6"))
+        Assert.Equal({"6?CF?"}, OpenCommands())
     End Sub
 
     <Fact>
@@ -65,7 +71,7 @@ Public Class CommandTests
 
         RunCommands("8?RB?", "9?DL?Jan_01_2024,Jan_02_2024")
 
-        Assert.Equal({"RestartServer.bat", "DeleteLogFile.bat"}, File.ReadAllLines(Path.Combine(ScriptsFolder, "scripts-ran.txt")).Select(Function(l) l.Trim()).ToArray())
+        Assert.Equal({"RestartServer.bat", "DeleteLogFile.bat Jan_01_2024 Jan_02_2024"}, File.ReadAllLines(Path.Combine(ScriptsFolder, "scripts-ran.txt")).Select(Function(l) l.Trim()).ToArray())
         Assert.Empty(OpenCommands())
     End Sub
 
