@@ -140,37 +140,37 @@ Public Class ClientService
     End Sub
 
     Private Sub BBWatchDog()
-        Dim EventLogKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Cypress", True)
+        Dim settingsKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\Cypress", True)
         ' Restart Data Collector service if DCServiceRestart is set
         Try
 
             Dim restartDCService As Boolean = False
-            If EventLogKey.GetValue("DCServiceRestart") <> "" Then
-                restartDCService = CBool(EventLogKey.GetValue("DCServiceRestart"))
+            If settingsKey.GetValue("DCServiceRestart") <> "" Then
+                restartDCService = CBool(settingsKey.GetValue("DCServiceRestart"))
             End If
 
             If restartDCService Then
 
                 _logData.Log("Restart DataCollectorService", MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
 
-                Dim SMSS As System.ServiceProcess.ServiceController = _
+                Dim dcService As System.ServiceProcess.ServiceController = _
                  New System.ServiceProcess.ServiceController()
 
-                SMSS.ServiceName = "DataCollectorService"
+                dcService.ServiceName = "DataCollectorService"
 
-                If SMSS.Status <> ServiceControllerStatus.Stopped Then
-                    If SMSS.Status <> ServiceControllerStatus.StopPending Then SMSS.Stop()
-                    SMSS.WaitForStatus(ServiceControllerStatus.Stopped, TimeSpan.FromSeconds(60))
-                    SMSS.Start()
-                ElseIf SMSS.Status = ServiceControllerStatus.Stopped Then
-                    SMSS.Start()
+                If dcService.Status <> ServiceControllerStatus.Stopped Then
+                    If dcService.Status <> ServiceControllerStatus.StopPending Then dcService.Stop()
+                    dcService.WaitForStatus(ServiceControllerStatus.Stopped, TimeSpan.FromSeconds(60))
+                    dcService.Start()
+                ElseIf dcService.Status = ServiceControllerStatus.Stopped Then
+                    dcService.Start()
                 End If
-                EventLogKey.SetValue("DCServiceRestart", "0", Microsoft.Win32.RegistryValueKind.String)
+                settingsKey.SetValue("DCServiceRestart", "0", Microsoft.Win32.RegistryValueKind.String)
                 _logData.Log("Set DCServiceRestart=0", MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
             End If
 
         Finally
-            EventLogKey.Close()
+            settingsKey.Close()
         End Try
 
         If Not m_ramCounter Is Nothing Then
@@ -332,50 +332,50 @@ Public Class ClientService
                 Dim i As Integer = 0
                 For i = 0 To cmd.Length - 1
 
-                    Dim val As String() = cmd(i).Split("?"c)
+                    Dim CMDandParam As String() = cmd(i).Split("?"c)
 
-                    If val.Length > 1 Then
+                    If CMDandParam.Length > 1 Then
                         'Break if the parameters are not availaable
-                        If val(1) = "" Then
+                        If CMDandParam(1) = "" Then
                             Exit For
                         Else
-                            Select Case val(1)
+                            Select Case CMDandParam(1)
                                 Case "NS"
                                     'NS command to set node status
                                     '<NodeID:integer>:compress:<Status:integer>
-                                    _logData.Log("NS CMDandParam(2)=" & val(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
-                                    If val(2) = "" Then
+                                    _logData.Log("NS CMDandParam(2)=" & CMDandParam(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
+                                    If CMDandParam(2) = "" Then
                                         _logData.Log("OnTimeEvent()-Bad parameter" & cmd(i), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
                                         Exit For
                                     Else
                                         'Set node Status
-                                        Dim nodeparams As String() = val(2).Split(","c)
+                                        Dim nodeparams As String() = CMDandParam(2).Split(","c)
                                         Dim response As Integer = GetNodeStatus(SiteID, cmd(i), nodeparams(0), nodeparams(1), nodeparams(2))
                                     End If
                                 Case "NS1"
                                     '<NodeID:integer>:compress:<Status:integer>
-                                    _logData.Log("NS CMDandParam(2)=" & val(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
-                                    If val(2) = "" Then
+                                    _logData.Log("NS CMDandParam(2)=" & CMDandParam(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
+                                    If CMDandParam(2) = "" Then
                                         _logData.Log("OnTimeEvent()-Bad parameter" & cmd(i), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
                                         Exit For
                                     Else
                                         'Set node Status
-                                        Dim nodeparams As String() = val(2).Split(","c)
+                                        Dim nodeparams As String() = CMDandParam(2).Split(","c)
                                         Dim response As Integer = GetNodeStatus(SiteID, cmd(i), nodeparams(0), nodeparams(1), nodeparams(2))
                                     End If
                                 Case "UR"
                                     'UR command to set update rate
-                                    _logData.Log("UR CMDandParam(2)=" & val(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
-                                    POLL_TIME = val(2)
+                                    _logData.Log("UR CMDandParam(2)=" & CMDandParam(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
+                                    POLL_TIME = CMDandParam(2)
 
                                     oTALVITRAService.UpdateCommand(SiteID, cmd(i))
                                 Case "CF"
                                     'CF command to request current configuration
-                                    _logData.Log("CF CMDandParam(2)=" & val(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
-                                    Dim response As String = GetNodeSetting(SiteID, cmd(i), val(2))
+                                    _logData.Log("CF CMDandParam(2)=" & CMDandParam(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
+                                    Dim response As String = GetNodeSetting(SiteID, cmd(i), CMDandParam(2))
                                 Case "SR"
                                     'SR command to request current service status
-                                    _logData.Log("SR CMDandParam(2)=" & val(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
+                                    _logData.Log("SR CMDandParam(2)=" & CMDandParam(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
 
                                     ' Get General Setting
                                     Dim response As String = GetSiteSetting()
@@ -389,36 +389,36 @@ Public Class ClientService
                                     RestartServer()
                                 Case "DL"
                                     'DL command - Delete Log Files
-                                    _logData.Log("DL CMDandParam(2)=" & val(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
+                                    _logData.Log("DL CMDandParam(2)=" & CMDandParam(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
 
-                                    Dim dlVal As String() = val(2).Split(","c)
+                                    Dim dlVal As String() = CMDandParam(2).Split(","c)
 
                                     DeleteLogFiles(dlVal(0), dlVal(1))
                                     oTALVITRAService.UpdateCommand(SiteID, cmd(i))
                                 Case "RP"
-                                    _logData.Log("RP CMDandParam(2)=" & val(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
-                                    RestartProcess(val(2))
+                                    _logData.Log("RP CMDandParam(2)=" & CMDandParam(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
+                                    RestartProcess(CMDandParam(2))
                                     oTALVITRAService.UpdateCommand(SiteID, cmd(i))
                                 Case "TT"
                                     '<NodeID:integer>:compress:<Status:integer>
-                                    _logData.Log("TT CMDandParam(2)=" & val(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
-                                    If val(2) = "" Then
+                                    _logData.Log("TT CMDandParam(2)=" & CMDandParam(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
+                                    If CMDandParam(2) = "" Then
                                         _logData.Log("OnTimeEvent()-Bad parameter" & cmd(i), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
                                         Exit For
                                     Else
                                         'Set Transaction Time
-                                        Dim params As String() = val(2).Split(","c)
+                                        Dim params As String() = CMDandParam(2).Split(","c)
                                         Dim response As Integer = GetNodeData(SiteID, cmd(i), params(0), params(1), params(2))
                                     End If
                                 Case "TT1"
                                     '<NodeID:integer>:compress:<Status:integer>
-                                    _logData.Log("TT CMDandParam(2)=" & val(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
-                                    If val(2) = "" Then
+                                    _logData.Log("TT CMDandParam(2)=" & CMDandParam(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
+                                    If CMDandParam(2) = "" Then
                                         _logData.Log("OnTimeEvent()-Bad parameter" & cmd(i), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
                                         Exit For
                                     Else
                                         'Set Transaction Time
-                                        Dim params As String() = val(2).Split(","c)
+                                        Dim params As String() = CMDandParam(2).Split(","c)
                                         Dim response As Integer = GetNodeData(SiteID, cmd(i), params(0), params(1), params(2))
                                     End If
                                 Case "TS"
@@ -436,17 +436,17 @@ Public Class ClientService
                                 Case "DF"
                                     'DF command
                                     _logData.Log("DF", MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
-                                    Browse(val(2), FileExtensions.all, SiteID)
+                                    Browse(CMDandParam(2), FileExtensions.all, SiteID)
                                     oTALVITRAService.UpdateCommand(SiteID, cmd(i))
                                 Case "SD"
-                                    _logData.Log("TT CMDandParam(2)=" & val(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
+                                    _logData.Log("TT CMDandParam(2)=" & CMDandParam(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
 
-                                    Dim params As String() = val(2).Split(","c)
+                                    Dim params As String() = CMDandParam(2).Split(","c)
                                     Dim response As Integer = GetServerDiagnosticData(SiteID, cmd(i), params(0), params(1), params(2))
                                 Case "SD1"
-                                    _logData.Log("TT CMDandParam(2)=" & val(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
+                                    _logData.Log("TT CMDandParam(2)=" & CMDandParam(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
 
-                                    Dim params As String() = val(2).Split(","c)
+                                    Dim params As String() = CMDandParam(2).Split(","c)
                                     Dim response As Integer = GetServerDiagnosticData(SiteID, cmd(i), params(0), params(1), params(2))
                                 Case Else
                                     _logData.Log("cmd can't be processed by this site just close it", MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
