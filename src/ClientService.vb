@@ -174,7 +174,7 @@ Public Class ClientService
         End Try
 
         If Not m_ramCounter Is Nothing Then
-            Dim MemAvailable As Object = CInt(m_ramCounter.NextValue)
+            Dim MemAvailable As Integer = CInt(m_ramCounter.NextValue)
             If MemAvailable < 200 Then
                 _logData.Log("Memory available is too low. MemAvailable= " & MemAvailable & "MB. Call IISReset.", MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
                 Dim comstring As String = "cmd /c " & Chr(34) & "IISRESET /RESTART /REBOOTONERROR /TIMEOUT:100"
@@ -305,10 +305,6 @@ Public Class ClientService
             oTALVITRAService.Proxy = ProxyObject
         End If
 
-        Dim addCntr As Integer = 0, delCntr As Integer = 0
-        Dim action As String = ""
-        Static SleepCounter As Integer = 0
-
         If My.Computer.Network.IsAvailable Then
 
             _logData.Log("Network connection is OK", MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
@@ -350,7 +346,7 @@ Public Class ClientService
                                     Else
                                         'Set node Status
                                         Dim nodeparams As String() = CMDandParam(2).Split(","c)
-                                        Dim response As Integer = GetNodeStatus(SiteID, cmd(i), nodeparams(0), nodeparams(1), nodeparams(2))
+                                        GetNodeStatus(SiteID, cmd(i), nodeparams(0), nodeparams(1), nodeparams(2))
                                     End If
                                 Case "NS1"
                                     '<NodeID:integer>:compress:<Status:integer>
@@ -361,7 +357,7 @@ Public Class ClientService
                                     Else
                                         'Set node Status
                                         Dim nodeparams As String() = CMDandParam(2).Split(","c)
-                                        Dim response As Integer = GetNodeStatus(SiteID, cmd(i), nodeparams(0), nodeparams(1), nodeparams(2))
+                                        GetNodeStatus(SiteID, cmd(i), nodeparams(0), nodeparams(1), nodeparams(2))
                                     End If
                                 Case "UR"
                                     'UR command to set update rate
@@ -372,7 +368,7 @@ Public Class ClientService
                                 Case "CF"
                                     'CF command to request current configuration
                                     _logData.Log("CF CMDandParam(2)=" & CMDandParam(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
-                                    Dim response As String = GetNodeSetting(SiteID, cmd(i), CMDandParam(2))
+                                    GetNodeSetting(SiteID, cmd(i), CMDandParam(2))
                                 Case "SR"
                                     'SR command to request current service status
                                     _logData.Log("SR CMDandParam(2)=" & CMDandParam(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
@@ -408,7 +404,7 @@ Public Class ClientService
                                     Else
                                         'Set Transaction Time
                                         Dim params As String() = CMDandParam(2).Split(","c)
-                                        Dim response As Integer = GetNodeData(SiteID, cmd(i), params(0), params(1), params(2))
+                                        GetNodeData(SiteID, cmd(i), params(0), params(1), params(2))
                                     End If
                                 Case "TT1"
                                     '<NodeID:integer>:compress:<Status:integer>
@@ -419,12 +415,12 @@ Public Class ClientService
                                     Else
                                         'Set Transaction Time
                                         Dim params As String() = CMDandParam(2).Split(","c)
-                                        Dim response As Integer = GetNodeData(SiteID, cmd(i), params(0), params(1), params(2))
+                                        GetNodeData(SiteID, cmd(i), params(0), params(1), params(2))
                                     End If
                                 Case "TS"
                                     'TS command to transfer DB information
                                     _logData.Log("TS", MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
-                                    Dim sms As String = CStr(GetSMSRecipients())
+                                    Dim sms As String = GetSMSRecipients()
 
                                     oTALVITRAService.SetSMSRecipients1(SiteID, sms)
                                     oTALVITRAService.UpdateCommand(SiteID, cmd(i))
@@ -442,12 +438,12 @@ Public Class ClientService
                                     _logData.Log("TT CMDandParam(2)=" & CMDandParam(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
 
                                     Dim params As String() = CMDandParam(2).Split(","c)
-                                    Dim response As Integer = GetServerDiagnosticData(SiteID, cmd(i), params(0), params(1), params(2))
+                                    GetServerDiagnosticData(SiteID, cmd(i), params(0), params(1), params(2))
                                 Case "SD1"
                                     _logData.Log("TT CMDandParam(2)=" & CMDandParam(2), MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
 
                                     Dim params As String() = CMDandParam(2).Split(","c)
-                                    Dim response As Integer = GetServerDiagnosticData(SiteID, cmd(i), params(0), params(1), params(2))
+                                    GetServerDiagnosticData(SiteID, cmd(i), params(0), params(1), params(2))
                                 Case Else
                                     _logData.Log("cmd can't be processed by this site just close it", MODULE_NAME, TextLogger.clsLog._logLevelType.dbug)
                                     oTALVITRAService.UpdateCommand(SiteID, cmd(i))
@@ -611,8 +607,8 @@ Public Class ClientService
 
         End Try
 
-        sb.Append("CPU Usage:" & CStr(CInt(m_ProcessorCounter.NextValue())) & "%;")
-        sb.Append("Memory Available:" & CStr(CInt(m_ramCounter.NextValue())) & "MB;")
+        sb.Append("CPU Usage:" & CInt(m_ProcessorCounter.NextValue()) & "%;")
+        sb.Append("Memory Available:" & CInt(m_ramCounter.NextValue()) & "MB;")
 
 
         _logData.Log("End GetServiceStatus()", "GlobalModule", TextLogger.clsLog._logLevelType.dbug)

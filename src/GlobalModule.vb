@@ -691,7 +691,7 @@ Module GlobalModule
         Return Data.ToString
     End Function
 
-    Public Function GetSMSRecipients()
+    Public Function GetSMSRecipients() As String
         'Purpose:  This function download SMS recipient to server
         'Returns: String data
         _logData.Log("Start GetSMSRecipients()", "GlobalModule")
@@ -844,7 +844,7 @@ Module GlobalModule
 
                 If SaveFile(objFile.FileLocation, _
                               objFile.Name, _
-                            CType(objFile.FileContent, Byte())) = True Then
+                            objFile.FileContent) = True Then
                     _logData.Log("File saved sucessfull at " & objFile.FileLocation & "\" & objFile.Name, "GlobalModule")
                 Else
                     _logData.Log("Save file failure!", "GlobalModule")
@@ -885,7 +885,7 @@ Module GlobalModule
 
                 If SaveFile(objFile.FileLocation, _
                               objFile.Name, _
-                            CType(objFile.FileContent, Byte())) = True Then
+                            objFile.FileContent) = True Then
                     _logData.Log("File saved sucessfull at " & objFile.FileLocation & "\" & objFile.Name, "GlobalModule")
                 Else
                     _logData.Log("Save file failure!", "GlobalModule")
@@ -937,7 +937,7 @@ Module GlobalModule
 
                 If SaveFile(FObj.FileLocation, _
                               FObj.Name, _
-                            CType(FObj.FileContent, Byte())) = True Then
+                            FObj.FileContent) = True Then
                     _logData.Log("File saved sucessfull at " & FObj.FileLocation & "\" & FObj.Name, "GlobalModule")
                 Else
                     _logData.Log("Save file failure!", "GlobalModule")
