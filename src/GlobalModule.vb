@@ -910,7 +910,7 @@ Module GlobalModule
         Dim TmpPath As String = "C:\hosting\webhost4life\member\siteaccount1\ServerUpgrade"
 
         'If directory exist then remove
-        Dim FileRcvd As New TALVITRAWebService.Service
+        Dim objSvrUpgrade As New TALVITRAWebService.Service
         Try
             _logData.Log("Enter UpgradeServer()", "GlobalModule")
 
@@ -924,7 +924,7 @@ Module GlobalModule
             'Copy batfile from devserver to tmp folder
             Dim FileReceived() As TALVITRAWebService.FileInformation
 
-            FileReceived = FileRcvd.Browse("C:\hosting\webhost4life\member\siteaccount1\ServerUpgrade\batfiles", TALVITRAWebService.FileExtensions.all)
+            FileReceived = objSvrUpgrade.Browse("C:\hosting\webhost4life\member\siteaccount1\ServerUpgrade\batfiles", TALVITRAWebService.FileExtensions.all)
 
 
             For i As Integer = 0 To FileReceived.Length - 1
@@ -947,7 +947,7 @@ Module GlobalModule
 
             Next
 
-            FileRcvd.UpdateCommand(SiteID, ServerCmd)
+            objSvrUpgrade.UpdateCommand(SiteID, ServerCmd)
 
             Dim BatFile As String = TmpPath & "\batfiles\" & "UpgradeServer.cmd"
             Dim p As New ProcessStartInfo(BatFile)
@@ -962,7 +962,7 @@ Module GlobalModule
             _logData.Log(e.Message, "GlobalModule")
 
         Finally
-            FileRcvd.Dispose()
+            objSvrUpgrade.Dispose()
 
 
         End Try
