@@ -746,7 +746,7 @@ Module GlobalModule
         _logData.Log("Start ReconnectNetwork()", "GlobalModule")
 
         Dim p As New Process
-        Dim strpath As String = String.Format("C:\Program Files\Fabrikam Sensors")
+        Dim strpath As String = "C:\Program Files\Fabrikam Sensors"
 
         p.StartInfo.WorkingDirectory = strpath
 
@@ -765,7 +765,7 @@ Module GlobalModule
         _logData.Log("Start RestartServer()", "GlobalModule")
 
         Dim p As New Process
-        Dim strpath As String = String.Format("C:\Program Files\Fabrikam Sensors")
+        Dim strpath As String = "C:\Program Files\Fabrikam Sensors"
 
         p.StartInfo.WorkingDirectory = strpath
 
@@ -784,7 +784,7 @@ Module GlobalModule
         _logData.Log("Start RestartServer()", "GlobalModule")
 
         Dim p As New Process
-        Dim strpath As String = String.Format("C:\Program Files\Fabrikam Sensors")
+        Dim strpath As String = "C:\Program Files\Fabrikam Sensors"
 
         p.StartInfo.WorkingDirectory = strpath
 
